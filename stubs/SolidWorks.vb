@@ -107,10 +107,9 @@ Namespace SolidWorks.Interop.sldworks
         ''' <summary>True while the document has unsaved changes.</summary>
         Public Property SaveFlag As Boolean
 
-        Public Function AddFeature(ByVal TypeName As String, Optional ByVal Specific As Object = Nothing) As Feature
-            AddFeature = New Feature(Me, TypeName, Specific)
-            Features.Add(AddFeature)
-        End Function
+        Public Sub AddFeature(ByVal TypeName As String, Optional ByVal Specific As Object = Nothing)
+            Features.Add(New Feature(Me, TypeName, Specific))
+        End Sub
 
         Public Function GetSaveFlag() As Boolean
             Return SaveFlag
