@@ -115,6 +115,7 @@ Public Class SwAddin
 				' without showing the message again. A missing value defaults to now, which
 				' gives a difference near 0 and shows the message.
 				If tliccur.TotalSeconds >= 0.5 And tliccur.TotalSeconds <= 30 Then
+					pathkey.Close()
 					Return False
 				End If
 			End If
@@ -134,6 +135,7 @@ Public Class SwAddin
 				pathkey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CKIT\BTKIT0010100SWCK2010")
 				pathkey.SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
 			End If
+			pathkey.Close()
 			Return False
 		End If
 
@@ -185,6 +187,7 @@ Public Class SwAddin
 				g_AddinMenuSW = 0
 			End If
 		End If
+		pathkey.Close()
 
 		Return True
 	End Function
@@ -197,17 +200,19 @@ Public Class SwAddin
 		If g_AddinMenuSW = 1 Then
 			pathkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CKIT\BTKIT0010100SWCK2010", True)
 			pathcode = pathkey.GetValue("06", "")
+			pathkey.Close()
 			' When that dll is present, the licence items are left in place, the same as in
 			' ConnectToSW.
 			If pathcode <> "" Then
 				bufca = Dir(pathcode & "\PririmexSWCKit.dll")
 				If bufca <> "" Then
 					g_AddinMenuSW = 0
-					Return True
 				End If
 			End If
-			iSwApp.RemoveMenu(CInt(swDocumentTypes_e.swDocNONE), "ライセンス返却@ｺﾚｸｼｮﾝｷｯﾄ", "")
-			iSwApp.RemoveMenu(CInt(swDocumentTypes_e.swDocNONE), "残期間表示@ｺﾚｸｼｮﾝｷｯﾄ", "")
+			If g_AddinMenuSW = 1 Then
+				iSwApp.RemoveMenu(CInt(swDocumentTypes_e.swDocNONE), "ライセンス返却@ｺﾚｸｼｮﾝｷｯﾄ", "")
+				iSwApp.RemoveMenu(CInt(swDocumentTypes_e.swDocNONE), "残期間表示@ｺﾚｸｼｮﾝｷｯﾄ", "")
+			End If
 		End If
 
 		' Releasing the COM reference and running two collect-and-finalize passes frees the
