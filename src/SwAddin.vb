@@ -88,17 +88,17 @@ Public Class SwAddin
 		iSwApp = CType(ThisSW, SldWorks)
 		addinID = Cookie
 
-		Dim dtwk As Date = "2010/03/01"
+		Dim lastShown As Date
 		iSwApp.SetAddinCallbackInfo(0, Me, addinID)
 
 		'SolidWorksバージョンチェック
-		Dim bufica As String
+		Dim storedValue As String
 		Dim i As Integer
-		Dim tolic As String
-		Dim pathcode As String
-		Dim pathnum As Integer
+		Dim message As String
+		Dim kitFolder As String
+		Dim subMenuCount As Integer
 		Dim pathkey As Microsoft.Win32.RegistryKey
-		Dim forinst As Object
+		Dim subMenus As Object
 
 		Dim swRev As String = iSwApp.RevisionNumber
 		' The major version comes from the first two characters of RevisionNumber, so "32.1.0"
@@ -108,25 +108,25 @@ Public Class SwAddin
 		If swCV < 30 Or swCV > 32 Then
 			pathkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CKIT\BTKIT0010100SWCK2010", True)
 			If Not pathkey Is Nothing Then
-				bufica = pathkey.GetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
-				dtwk = bufica
-				Dim tliccur As TimeSpan = CDate(Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss")) - dtwk
+				storedValue = pathkey.GetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
+				lastShown = storedValue
+				Dim sinceShown As TimeSpan = CDate(Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss")) - lastShown
 				' If the last rejection was recorded 0.5 to 30 seconds ago, loading fails
 				' without showing the message again. A missing value defaults to now, which
 				' gives a difference near 0 and shows the message.
-				If tliccur.TotalSeconds >= 0.5 And tliccur.TotalSeconds <= 30 Then
+				If sinceShown.TotalSeconds >= 0.5 And sinceShown.TotalSeconds <= 30 Then
 					pathkey.Close()
 					Return False
 				End If
 			End If
 
-			tolic = "現在、使用中のツールはSolidWorks2024対応版です。" + vbCr + vbCr
+			message = "現在、使用中のツールはSolidWorks2024対応版です。" + vbCr + vbCr
 			If swCV = 33 Then
-				tolic &= "SolidWorks2025は、未対応バージョンのため、組込を中止します。"
+				message &= "SolidWorks2025は、未対応バージョンのため、組込を中止します。"
 			Else
-				tolic &= "未対応バージョンのため、組込を中止します。"
+				message &= "未対応バージョンのため、組込を中止します。"
 			End If
-			MsgBox(tolic, MsgBoxStyle.Exclamation, "ＣＡＤ便利ツール")
+			MsgBox(message, MsgBoxStyle.Exclamation, "ＣＡＤ便利ツール")
 			If Not pathkey Is Nothing Then
 				' Records when the message was shown, which the check above compares against
 				' on the next load.
@@ -153,34 +153,34 @@ Public Class SwAddin
 		iSwApp.AddMenuItem4(CInt(swDocumentTypes_e.swDocASSEMBLY), addinID, "アセンブリ構成部品並べ替え@ﾕｰﾃｨﾘﾃｨ", 0, "SWSortComp", "", "アセンブリ構成部品並べ替え", "")
 
 		pathkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CKIT\BTKIT0010100SWCK2010", True)
-		bufica = pathkey.GetValue(regName, "")
+		storedValue = pathkey.GetValue(regName, "")
 		' The value holds "menu name,dll path" and is written only when it differs from the
 		' stored one.
-		If bufica <> "アセンブリ構成部品並べ替え," + My.Application.Info.DirectoryPath + "\FenleLix.dll" Then
+		If storedValue <> "アセンブリ構成部品並べ替え," + My.Application.Info.DirectoryPath + "\FenleLix.dll" Then
 			pathkey.SetValue(regName, "アセンブリ構成部品並べ替え," + My.Application.Info.DirectoryPath + "\FenleLix.dll")
 		End If
 		g_AddinMenuSW = 1
 		' If another add-in already added the licence-return item, this one does not add it
 		' again. g_AddinMenuSW = 0 then means these items are not ours to remove on
 		' disconnect.
-		pathnum = iSwApp.Frame.GetSubMenuCount(swDocumentTypes_e.swDocNONE, "ｺﾚｸｼｮﾝｷｯﾄ")
-		If pathnum > 0 Then
-			forinst = iSwApp.Frame.GetSubMenus(swDocumentTypes_e.swDocNONE, "ｺﾚｸｼｮﾝｷｯﾄ")
-			For i = 0 To pathnum - 1
-				If forinst(i) = "ライセンス返却" Then
+		subMenuCount = iSwApp.Frame.GetSubMenuCount(swDocumentTypes_e.swDocNONE, "ｺﾚｸｼｮﾝｷｯﾄ")
+		If subMenuCount > 0 Then
+			subMenus = iSwApp.Frame.GetSubMenus(swDocumentTypes_e.swDocNONE, "ｺﾚｸｼｮﾝｷｯﾄ")
+			For i = 0 To subMenuCount - 1
+				If subMenus(i) = "ライセンス返却" Then
 					g_AddinMenuSW = 0
 					Exit For
 				End If
 			Next
 		End If
 		If g_AddinMenuSW = 1 Then
-			pathcode = pathkey.GetValue("06", "")
+			kitFolder = pathkey.GetValue("06", "")
 			' The licence items are added only when no folder is stored under "06" or that
 			' folder lacks PririmexSWCKit.dll.
-			If pathcode = "" Then
+			If kitFolder = "" Then
 				iSwApp.AddMenuItem3(CInt(swDocumentTypes_e.swDocNONE), addinID, "ライセンス返却@ｺﾚｸｼｮﾝｷｯﾄ", -1, "PririmexLHenkyaku", "", "コレクションキットツール", "")
 				iSwApp.AddMenuItem3(CInt(swDocumentTypes_e.swDocNONE), addinID, "残期間表示@ｺﾚｸｼｮﾝｷｯﾄ", -1, "PririmexLkcheck", "", "コレクションキットツール", "")
-			ElseIf Dir(pathcode & "\PririmexSWCKit.dll") = "" Then
+			ElseIf Dir(kitFolder & "\PririmexSWCKit.dll") = "" Then
 				iSwApp.AddMenuItem3(CInt(swDocumentTypes_e.swDocNONE), addinID, "ライセンス返却@ｺﾚｸｼｮﾝｷｯﾄ", -1, "PririmexLHenkyaku", "", "コレクションキットツール", "")
 				iSwApp.AddMenuItem3(CInt(swDocumentTypes_e.swDocNONE), addinID, "残期間表示@ｺﾚｸｼｮﾝｷｯﾄ", -1, "PririmexLkcheck", "", "コレクションキットツール", "")
 			Else
@@ -193,19 +193,17 @@ Public Class SwAddin
 	End Function
 
 	Public Function DisconnectFromSW() As Boolean Implements SolidWorks.Interop.swpublished.SwAddin.DisconnectFromSW
-		Dim bufca As String
-		Dim pathcode As String
+		Dim kitFolder As String
 		Dim pathkey As Microsoft.Win32.RegistryKey
 		iSwApp.RemoveMenu(CInt(swDocumentTypes_e.swDocASSEMBLY), "アセンブリ構成部品並べ替え@ﾕｰﾃｨﾘﾃｨ", "")
 		If g_AddinMenuSW = 1 Then
 			pathkey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\CKIT\BTKIT0010100SWCK2010", True)
-			pathcode = pathkey.GetValue("06", "")
+			kitFolder = pathkey.GetValue("06", "")
 			pathkey.Close()
 			' When that dll is present, the licence items are left in place, the same as in
 			' ConnectToSW.
-			If pathcode <> "" Then
-				bufca = Dir(pathcode & "\PririmexSWCKit.dll")
-				If bufca <> "" Then
+			If kitFolder <> "" Then
+				If Dir(kitFolder & "\PririmexSWCKit.dll") <> "" Then
 					g_AddinMenuSW = 0
 				End If
 			End If
