@@ -238,7 +238,6 @@ Public Class SwAddin
 			Return
 		End If
 
-		Dim bRet As Boolean
 		Dim swModel As ModelDoc2 = Nothing
 
 		Try
@@ -247,16 +246,14 @@ Public Class SwAddin
 
 			' A true save flag means the document has unsaved changes. The dialog must start
 			' from the saved state.
-			bRet = swModel.GetSaveFlag
-			If bRet = True Then
+			If swModel.GetSaveFlag Then
 				If MessageBox.Show("開いているファイルが保存されていません。" & vbCrLf & _
 									"保存した状態から起動する必要があります。" & vbCrLf & _
 									"ファイルを保存しますか？" _
 									, "アセンブリ構成部品並べ替え", System.Windows.Forms.MessageBoxButtons.YesNoCancel) = Windows.Forms.DialogResult.Yes Then
 					swModel.Save3(0, 0, 0)
 					' The flag is checked again because Save3 can leave the document unsaved.
-					bRet = swModel.GetSaveFlag
-					If bRet = True Then
+					If swModel.GetSaveFlag Then
 						MessageBox.Show("ファイルが保存されていません。", "アセンブリ構成部品並べ替え")
 						Exit Sub
 					End If
