@@ -4,7 +4,6 @@ Option Infer Off
 
 Imports SolidWorks.Interop.sldworks
 Imports SolidWorks.Interop.swconst
-Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 
 ''' <summary>
@@ -46,7 +45,6 @@ Public Class ProgressForm
     End Sub
 
     Private Sub bwSortComp_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bwSortComp.DoWork
-        Dim bw As BackgroundWorker = TryCast(sender, BackgroundWorker)
         Dim args As Tuple(Of SldWorks, Boolean, Boolean, Boolean) = TryCast(e.Argument, Tuple(Of SldWorks, Boolean, Boolean, Boolean))
         Dim swApp As SldWorks = args.Item1
         Dim SortASC As Boolean = args.Item2
@@ -127,17 +125,17 @@ Public Class ProgressForm
                 ' The kind that the priority setting puts second is added first. With SortASC
                 ' true, name groups run from last key to first.
                 SortOJ = If(SortFirstPart, AssyFeatures, PartFeatures)
-                Dim sortedAF As SortedList(Of String, Component2)() = SortOJ.Values.ToArray()
+                Dim sortedSecondKind As SortedList(Of String, Component2)() = SortOJ.Values.ToArray()
                 If SortASC Then
-                    Array.Reverse(sortedAF)
+                    Array.Reverse(sortedSecondKind)
                 End If
-                sortedCompG.AddRange(sortedAF)
+                sortedCompG.AddRange(sortedSecondKind)
                 SortOJ = If(SortFirstPart, PartFeatures, AssyFeatures)
-                Dim sortedPF As SortedList(Of String, Component2)() = SortOJ.Values.ToArray()
+                Dim sortedFirstKind As SortedList(Of String, Component2)() = SortOJ.Values.ToArray()
                 If SortASC Then
-                    Array.Reverse(sortedPF)
+                    Array.Reverse(sortedFirstKind)
                 End If
-                sortedCompG.AddRange(sortedPF)
+                sortedCompG.AddRange(sortedFirstKind)
             Else
                 Dim sortedF As SortedList(Of String, Component2)() = PartFeatures.Values.ToArray()
                 If SortASC Then
@@ -185,8 +183,7 @@ Public Class ProgressForm
     ''' Close ends the caller's ShowDialog.
     ''' </summary>
     Private Sub bwSortComp_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwSortComp.RunWorkerCompleted
-        Dim res As String = TryCast(e.Result, String)
-        _ResultMessage = res
+        _ResultMessage = TryCast(e.Result, String)
         Me.Close()
     End Sub
 End Class
